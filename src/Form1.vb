@@ -1,0 +1,216 @@
+Imports Microsoft.VisualBasic
+Imports System
+Imports System.ComponentModel
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports System.Runtime.InteropServices
+Imports System.Threading
+
+''' <summary>
+''' Summary description for Form1.
+''' </summary>
+Public Class Form1
+
+#Region "WinAPI Structure"
+
+    ''' <summary>
+    ''' The field order and the 260-character name must match the native layout.
+    ''' </summary>
+    <StructLayout(LayoutKind.Sequential)> _
+    Public Structure PROCESSENTRY32
+        Public dwSize As Int32
+        Public cntUsage As Int32
+        Public th32ProcessID As Int32
+        Public th32DefaultHeapID As Int32
+        Public th32ModuleID As Int32
+        Public cntThreads As Int32
+        Public th32ParentProcessID As Int32
+        Public pcPriClassBase As Int32
+        Public dwFlags As Int32
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260)> _
+        Public szExeFile As String
+        Public th32MemoryBase As Int32
+        Public th32AccessKey As Int32
+    End Structure
+
+    <StructLayout(LayoutKind.Sequential)> _
+    Public Structure SECURITY_ATTRIBUTES
+        Public nLength As Int32
+        Public lpSecurityDescriptor As IntPtr
+        <MarshalAs(UnmanagedType.Bool)> _
+        Public bInheritHandle As Boolean
+    End Structure
+
+#End Region
+
+#Region "WinAPI Function"
+    <DllImportAttribute("Toolhelp.dll")> _
+    Public Shared Function CreateToolhelp32Snapshot(ByVal flags As Int32, _
+       ByVal processid As Int32) As IntPtr
+    End Function
+
+    <DllImportAttribute("Toolhelp.dll")> _
+    Public Shared Function Process32First(ByVal flags As Int32, _
+       ByRef processid As PROCESSENTRY32) As Boolean
+    End Function
+
+    <DllImportAttribute("Toolhelp.dll")> _
+    Public Shared Function Process32Next(ByVal hSnapshot As IntPtr, _
+       ByRef lppe As PROCESSENTRY32) As Boolean
+    End Function
+
+    <DllImportAttribute("Toolhelp.dll")> _
+    Public Shared Function CloseToolhelp32Snapshot(ByVal hSnapshot As IntPtr) As Boolean
+    End Function
+
+    <DllImportAttribute("Coredll.dll")> _
+    Public Shared Function CreateMutex(ByVal lpsa As SECURITY_ATTRIBUTES, _
+       ByVal bInitialOwner As Boolean, ByVal lpName As String) As IntPtr
+    End Function
+
+    <DllImportAttribute("Coredll.dll")> _
+    Public Shared Function GetLastError() As Int32
+    End Function
+
+    <DllImportAttribute("Coredll.dll")> _
+    Public Shared Function CloseHandle(ByVal Handle As IntPtr) As Boolean
+    End Function
+
+#End Region
+
+    ''' <summary>
+    ''' The main entry point for the application.
+    ''' </summary>
+    Public Shared Sub Main()
+        Application.Run(My.Forms.Form1)
+    End Sub
+
+
+    Public Sub New()
+        '
+        ' Required for Windows Form Designer support
+        '
+        InitializeComponent()
+    End Sub 'New
+
+    Private FileName As String
+    Private FilePath As String
+    Private flag As Boolean = False
+    Private looptime As Integer = 1000
+
+    Private myThread As Thread
+
+    Public Sub ThreadFun()
+        Dim hlog As Boolean = False
+
+        'Snapshot application
+        Dim t As New PROCESSENTRY32
+        t = New PROCESSENTRY32()
+        t.dwSize = System.Runtime.InteropServices.Marshal.SizeOf(t)
+
+        Dim hSnapshot As New IntPtr
+        hSnapshot = IntPtr.Zero
+
+        ' Because hlog starts True, the first scan never launches the program. After that it is
+        ' reset to False before every scan.
+        hlog = True
+
+        While True
+
+            ' Flag 2 asks for a process snapshot. A result of -1 marks a failed snapshot, and the
+            ' loop simply tries again.
+            hSnapshot = CreateToolhelp32Snapshot(2, 0)
+
+            If Not hSnapshot.Equals(CType(-1, IntPtr)) Then
+
+                ' Process32First needs dwSize set to the marshaled size of the structure. The
+                ' structure is reused, so the size is set again on every scan.
+                t.dwSize = System.Runtime.InteropServices.Marshal.SizeOf(t)
+
+                Dim hProcess As Boolean = Process32First(hSnapshot.ToInt32, t)
+
+                While hProcess
+
+                    ' Only the bare file name is compared, not the path, and the match is exact.
+                    ' For example, "app.exe" matches only an entry named exactly "app.exe".
+                    If (t.szExeFile = FileName) Then
+                        hlog = True
+                    End If
+
+                    hProcess = Process32Next(hSnapshot, t)
+                    Thread.Sleep(5)
+                End While
+
+                If hlog = False Then
+                    System.Diagnostics.Process.Start(FilePath, "")
+                End If
+
+                hlog = False
+                Thread.Sleep(looptime)
+            End If
+
+            CloseToolhelp32Snapshot(hSnapshot)
+        End While
+
+    End Sub
+
+
+    '****************************************************************************
+    '* Purpose: to get the FileName from the full path
+    '* Arguments:  Path         (string)    Full path
+    '*             
+    '* Returns: Name of file    (string)
+    '****************************************************************************
+    Public Function GetFileName(ByVal Path As String) As String
+
+        Dim LastSlash As Object
+
+        'Retrieve the position of last slash
+        LastSlash = Path.LastIndexOf("\")
+
+        'Add 1 to get the position of the start of the filename (without the slash)
+        GetFileName = Path.Substring(LastSlash + 1)
+
+    End Function
+
+    Private Sub btnStart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnStart.Click
+        If flag = False Then
+            MessageBox.Show("You must select a program!!")
+            Return
+        End If
+        ' A non-numeric interval throws here, before any mutex is created.
+        looptime = Integer.Parse(txtWDT.Text)
+        Dim b As IntPtr = Form1.CreateMutex(New SECURITY_ATTRIBUTES(), False, "FiXiNdUsOfTiDlE")
+        Dim x As Integer = Form1.GetLastError
+
+        ' 183 means the named mutex already exists, so a watchdog is already running. This also
+        ' applies to a second Start click here. The new handle is closed and no thread is started.
+        If x = 183 Then
+            Form1.CloseHandle(b)
+        Else
+            myThread = New Thread(New ThreadStart(AddressOf ThreadFun))
+            myThread.Start()
+        End If
+    End Sub
+
+    Private Sub btnSelectFile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSelectFile.Click
+        OpenFileDialog1.ShowDialog()
+        ' A cancelled dialog fails this check and keeps the earlier selection.
+        If IO.File.Exists(OpenFileDialog1.FileName) Then
+            FileName = GetFileName(OpenFileDialog1.FileName)
+            txtPath.Text = OpenFileDialog1.FileName
+            FilePath = txtPath.Text
+            flag = True
+        End If
+
+    End Sub
+
+    Private Sub Form1_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
+        If myThread IsNot Nothing Then
+            ' ThreadFun never leaves its loop by itself, so Abort is the only way it ends.
+            myThread.Abort()
+            myThread.Join()
+        End If
+    End Sub
+
+End Class
