@@ -49,12 +49,13 @@ Module Ui
     ''' Starts the program through Form1.Main on a thread of its own and returns its window once shown.
     ''' </summary>
     Public Function Run(ByRef main As Thread) As Form1
+        Dim before As Integer = Application.OpenForms.Count
         main = New Thread(AddressOf Form1.Main)
         main.Start()
         For tries As Integer = 1 To 100
             Thread.Sleep(100)
-            If Application.OpenForms.Count > 0 AndAlso Application.OpenForms(0).Visible Then
-                Return CType(Application.OpenForms(0), Form1)
+            If Application.OpenForms.Count > before AndAlso Application.OpenForms(before).Visible Then
+                Return CType(Application.OpenForms(before), Form1)
             End If
         Next
         Throw New TimeoutException("Form1 did not open")
