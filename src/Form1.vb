@@ -63,8 +63,8 @@ Public Class Form1
     Public Shared Function CloseToolhelp32Snapshot(ByVal hSnapshot As IntPtr) As Boolean
     End Function
 
-    <DllImportAttribute("Coredll.dll")> _
-    Public Shared Function CreateMutex(ByVal lpsa As SECURITY_ATTRIBUTES, _
+    <DllImportAttribute("Coredll.dll", SetLastError:=True)> _
+    Public Shared Function CreateMutex(ByRef lpsa As SECURITY_ATTRIBUTES, _
        ByVal bInitialOwner As Boolean, ByVal lpName As String) As IntPtr
     End Function
 
@@ -181,7 +181,7 @@ Public Class Form1
         ' A non-numeric interval throws here, before any mutex is created.
         looptime = Integer.Parse(txtWDT.Text)
         Dim b As IntPtr = Form1.CreateMutex(New SECURITY_ATTRIBUTES(), False, "FiXiNdUsOfTiDlE")
-        Dim x As Integer = Form1.GetLastError
+        Dim x As Integer = Marshal.GetLastWin32Error()
 
         ' 183 means the named mutex already exists, so a watchdog is already running. This also
         ' applies to a second Start click here. The new handle is closed and no thread is started.

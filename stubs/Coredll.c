@@ -1,6 +1,7 @@
 /* Stand-in for the Windows CE device's Coredll.dll, built as libCoredll.so so that
  * Mono's DllImport("Coredll.dll") finds it. A named mutex is a lock on /tmp/Coredll.<name>.lock:
- * it is seen by every process on the machine and is freed when its handle closes or its process ends. */
+ * it is seen by every process on the machine and is freed when its handle closes or its process ends.
+ * The last error is errno, where Mono's DllImport SetLastError:=True reads it on Linux. */
 #include <errno.h>
 #include <fcntl.h>
 #include <stdint.h>
@@ -16,21 +17,22 @@ typedef struct {
     int32_t bInheritHandle;
 } SECURITY_ATTRIBUTES;
 
-static __thread int32_t last_error;
-
-intptr_t CreateMutex(SECURITY_ATTRIBUTES lpsa, int32_t bInitialOwner, const char *lpName)
+intptr_t CreateMutex(SECURITY_ATTRIBUTES *lpsa, int32_t bInitialOwner, const char *lpName)
 {
     char path[4096];
-    snprintf(path, sizeof path, "/tmp/Coredll.%s.lock", lpName ? lpName : "");
-    int fd = open(path, O_RDONLY | O_CREAT | O_CLOEXEC, 0666);
-    if (fd < 0) {
-        last_error = errno;
-        return 0;
+    if (lpName == NULL) { /* an unnamed mutex is new every time */
+        int fd = open("/dev/null", O_RDONLY | O_CLOEXEC);
+        errno = 0;
+        return fd < 0 ? 0 : fd;
     }
-    last_error = flock(fd, LOCK_EX | LOCK_NB) == 0 ? 0 : ERROR_ALREADY_EXISTS;
+    snprintf(path, sizeof path, "/tmp/Coredll.%s.lock", lpName);
+    int fd = open(path, O_RDONLY | O_CREAT | O_CLOEXEC, 0666);
+    if (fd < 0)
+        return 0;
+    errno = flock(fd, LOCK_EX | LOCK_NB) == 0 ? 0 : ERROR_ALREADY_EXISTS;
     return fd;
 }
 
-int32_t GetLastError(void) { return last_error; }
+int32_t GetLastError(void) { return errno; }
 
 int CloseHandle(intptr_t handle) { return close((int)handle) == 0; }
