@@ -178,8 +178,13 @@ Public Class Form1
             MessageBox.Show("You must select a program!!")
             Return
         End If
-        ' A non-numeric interval throws here, before any mutex is created.
-        looptime = Integer.Parse(txtWDT.Text)
+        ' An interval that is not a number of ms is refused before any mutex is created.
+        Dim ms As Integer
+        If Not Integer.TryParse(txtWDT.Text, ms) OrElse ms < 0 Then
+            MessageBox.Show("You must enter the WDT time in ms!!")
+            Return
+        End If
+        looptime = ms
         Dim b As IntPtr = Form1.CreateMutex(New SECURITY_ATTRIBUTES(), False, "FiXiNdUsOfTiDlE")
         Dim x As Integer = Marshal.GetLastWin32Error()
 

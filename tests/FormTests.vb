@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Threading
 Imports System.Windows.Forms
 Imports Xunit
@@ -43,15 +42,9 @@ Public Class FormTests
 
     <Fact>
     Public Sub StartWithNoProgramAsksForOne()
-        Dim message As String = Nothing
         Using window As New Form1()
             window.Show()
-            ' Mono's message box keeps its text in the field msgbox_text.
-            Click(window, "btnStart", Sub(box)
-                                          message = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
-                                          box.AcceptButton.PerformClick()
-                                      End Sub)
-            Assert.Equal("You must select a program!!", message)
+            Assert.Equal("You must select a program!!", Message(window, "btnStart"))
             Assert.Null(Field(window, "myThread"))
         End Using
     End Sub

@@ -15,8 +15,11 @@ Public Class StartTests
         Try
             Choose(first, program)
             Choose(second, program)
-            first.Controls("txtWDT").Text = "1 s"
-            Assert.Throws(Of FormatException)(Sub() Click(first, "btnStart"))
+            For Each wrong As String In {"1 s", "-5"}
+                first.Controls("txtWDT").Text = wrong
+                Assert.Equal("You must enter the WDT time in ms!!", Message(first, "btnStart"))
+                Assert.Null(Field(first, "myThread"))
+            Next
             first.Controls("txtWDT").Text = "60000"
             Click(first, "btnStart")
             Dim watch As Thread = CType(Field(first, "myThread"), Thread)

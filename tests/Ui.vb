@@ -29,6 +29,19 @@ Module Ui
     End Sub
 
     ''' <summary>
+    ''' Clicks the named button and answers the message box that it shows; returns the message.
+    ''' </summary>
+    Public Function Message(ByVal window As Form, ByVal name As String) As String
+        Dim text As String = Nothing
+        ' Mono's message box keeps its text in the field msgbox_text.
+        Click(window, name, Sub(box)
+                                text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                                box.AcceptButton.PerformClick()
+                            End Sub)
+        Return text
+    End Function
+
+    ''' <summary>
     ''' Picks a file with "...": types the path into the dialog's file name box and presses Open.
     ''' </summary>
     Public Sub Choose(ByVal window As Form, ByVal path As String)
