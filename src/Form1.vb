@@ -142,7 +142,9 @@ Public Class Form1
                 End While
 
                 If hlog = False Then
-                    System.Diagnostics.Process.Start(FilePath, "")
+                    ' Only the handle is released: the started program keeps running.
+                    Using started As System.Diagnostics.Process = System.Diagnostics.Process.Start(FilePath, "")
+                    End Using
                 End If
 
                 hlog = False
