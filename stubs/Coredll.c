@@ -20,6 +20,11 @@ typedef struct {
 intptr_t CreateMutex(SECURITY_ATTRIBUTES *lpsa, int32_t bInitialOwner, const char *lpName)
 {
     char path[4096];
+    if (lpName == NULL) { /* an unnamed mutex is new every time */
+        int fd = open("/dev/null", O_RDONLY | O_CLOEXEC);
+        errno = 0;
+        return fd < 0 ? 0 : fd;
+    }
     snprintf(path, sizeof path, "/tmp/Coredll.%s.lock", lpName);
     int fd = open(path, O_RDONLY | O_CREAT | O_CLOEXEC, 0666);
     if (fd < 0)
