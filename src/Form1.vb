@@ -50,8 +50,8 @@ Public Class Form1
     End Function
 
     <DllImportAttribute("Toolhelp.dll")> _
-    Public Shared Function Process32First(ByVal flags As Int32, _
-       ByRef processid As PROCESSENTRY32) As Boolean
+    Public Shared Function Process32First(ByVal hSnapshot As Int32, _
+       ByRef lppe As PROCESSENTRY32) As Boolean
     End Function
 
     <DllImportAttribute("Toolhelp.dll")> _
@@ -95,25 +95,25 @@ Public Class Form1
 
     Private FileName As String
     Private FilePath As String
-    Private flag As Boolean = False
+    Private fileSelected As Boolean = False
     Private looptime As Integer = 1000
 
     Private myThread As Thread
 
     Public Sub ThreadFun()
-        Dim hlog As Boolean = False
+        Dim running As Boolean = False
 
         'Snapshot application
-        Dim t As New PROCESSENTRY32
-        t = New PROCESSENTRY32()
-        t.dwSize = System.Runtime.InteropServices.Marshal.SizeOf(t)
+        Dim entry As New PROCESSENTRY32
+        entry = New PROCESSENTRY32()
+        entry.dwSize = System.Runtime.InteropServices.Marshal.SizeOf(entry)
 
         Dim hSnapshot As New IntPtr
         hSnapshot = IntPtr.Zero
 
-        ' Because hlog starts True, the first scan never launches the program. After that it is
+        ' Because running starts True, the first scan never launches the program. After that it is
         ' reset to False before every scan.
-        hlog = True
+        running = True
 
         While True
 
@@ -125,29 +125,29 @@ Public Class Form1
 
                 ' Process32First needs dwSize set to the marshaled size of the structure. The
                 ' structure is reused, so the size is set again on every scan.
-                t.dwSize = System.Runtime.InteropServices.Marshal.SizeOf(t)
+                entry.dwSize = System.Runtime.InteropServices.Marshal.SizeOf(entry)
 
-                Dim hProcess As Boolean = Process32First(hSnapshot.ToInt32, t)
+                Dim hasEntry As Boolean = Process32First(hSnapshot.ToInt32, entry)
 
-                While hProcess
+                While hasEntry
 
                     ' Only the bare file name is compared, not the path, and the match is exact.
                     ' For example, "app.exe" matches only an entry named exactly "app.exe".
-                    If (t.szExeFile = FileName) Then
-                        hlog = True
+                    If (entry.szExeFile = FileName) Then
+                        running = True
                     End If
 
-                    hProcess = Process32Next(hSnapshot, t)
+                    hasEntry = Process32Next(hSnapshot, entry)
                     Thread.Sleep(5)
                 End While
 
-                If hlog = False Then
+                If running = False Then
                     ' Only the handle is released: the started program keeps running.
                     Using started As System.Diagnostics.Process = System.Diagnostics.Process.Start(FilePath, "")
                     End Using
                 End If
 
-                hlog = False
+                running = False
                 Thread.Sleep(looptime)
             End If
 
@@ -176,7 +176,7 @@ Public Class Form1
     End Function
 
     Private Sub btnStart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnStart.Click
-        If flag = False Then
+        If fileSelected = False Then
             MessageBox.Show("You must select a program!!")
             Return
         End If
@@ -187,13 +187,13 @@ Public Class Form1
             Return
         End If
         looptime = ms
-        Dim b As IntPtr = Form1.CreateMutex(New SECURITY_ATTRIBUTES(), False, "FiXiNdUsOfTiDlE")
-        Dim x As Integer = Marshal.GetLastWin32Error()
+        Dim hMutex As IntPtr = Form1.CreateMutex(New SECURITY_ATTRIBUTES(), False, "FiXiNdUsOfTiDlE")
+        Dim lastError As Integer = Marshal.GetLastWin32Error()
 
         ' 183 means the named mutex already exists, so a watchdog is already running. This also
         ' applies to a second Start click here. The new handle is closed and no thread is started.
-        If x = 183 Then
-            Form1.CloseHandle(b)
+        If lastError = 183 Then
+            Form1.CloseHandle(hMutex)
         Else
             myThread = New Thread(New ThreadStart(AddressOf ThreadFun))
             myThread.Start()
@@ -207,7 +207,7 @@ Public Class Form1
             FileName = GetFileName(OpenFileDialog1.FileName)
             txtPath.Text = OpenFileDialog1.FileName
             FilePath = txtPath.Text
-            flag = True
+            fileSelected = True
         End If
 
     End Sub
