@@ -105,11 +105,9 @@ Public Class Form1
 
         'Snapshot application
         Dim entry As New PROCESSENTRY32
-        entry = New PROCESSENTRY32()
         entry.dwSize = System.Runtime.InteropServices.Marshal.SizeOf(entry)
 
         Dim hSnapshot As New IntPtr
-        hSnapshot = IntPtr.Zero
 
         ' Because running starts True, the first scan never launches the program. After that it is
         ' reset to False before every scan.
@@ -165,7 +163,7 @@ Public Class Form1
     '****************************************************************************
     Public Function GetFileName(ByVal Path As String) As String
 
-        Dim LastSlash As Object
+        Dim LastSlash As Integer
 
         'Retrieve the position of last slash
         LastSlash = Path.LastIndexOf("\")
